@@ -67,6 +67,7 @@ Public Class IxteMex
             strHash.Add("RCode", CInt(m_Mode))
             strHash.Add("TransID", 61)
             strXML = Fennoren.Web.Util4IPOPrint.IPOPrintHelper.GetInternalPOCopyHeader4Print(Con, strHash, m_isPending)
+            strHash = New Hashtable
             strHash.Add("gDate", strDate)
             strHash.Add("gSeries", m_IPOSeries)
             strHash.Add("gNumber", m_IPONumber)
@@ -87,7 +88,7 @@ Public Class IxteMex
             ' The report's DataMember and every binding path below refer to "Products", so
             ' this name must stay in step with them.
             dsFinalDetail.Tables(0).TableName = "Products"
-            strFINALHeader = New Text.StringBuilder
+            strFINALHeader = New StringBuilder
             clientName = Fennoren.Shopaid.Data4Sql.Setup.GetClientName(Con)
             strFINALHeader.Append(clientName & ControlChars.CrLf)
             Dim Rcopy As New RCIxteMex()
@@ -222,8 +223,8 @@ Public Class IxteMex
             Rcopy.cellQtyCaption.Size = New Size(64, 20)
             Rcopy.cellQty.Size = New Size(64, 20)
             Rcopy.lblQuantity.Text = dsFinalDetail.Tables(0).Rows.Count
-            Rcopy.cellTax.DataBindings.Add("Text", dsFinalDetail, strCur & "Products.TaxDescription")
-            Rcopy.cellAmt.DataBindings.Add("Text", dsFinalDetail, strCur & "Products.Amount")
+            Rcopy.cellTax.DataBindings.Add("Text", dsFinalDetail, "Products.TaxDescription")
+            Rcopy.cellAmt.DataBindings.Add("Text", dsFinalDetail, "Products.Amount")
             ' Val gives 0 for a value that does not parse as a number, so a missing total
             ' prints as zero in the chosen precision.
             Rcopy.lblQuantity.Text = Format(Val(dsFinalHeader.Tables(0).Rows(0)("NetQuantity")), strPrecision)

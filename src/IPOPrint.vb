@@ -1,0 +1,18 @@
+Namespace Global.Fennoren.Shopaid.Interfaces
+    ''' <summary>
+    ''' What the host sets on a purchase-order print before it calls CreatePrint for the report.
+    ''' </summary>
+    Public Interface IPOPrint
+        Function CreatePrint() As Object
+        Property FilePath() As String
+        Property ImagePath() As String
+        Property IsPending() As Boolean
+        Property Mode() As String
+        Property StoreCode() As Integer
+        Property TerminalNumber() As Integer
+        Property TransactionDate() As Date
+        Property TransactionNumber() As Integer
+        Property TransactionSeries() As String
+        Property Type() As String
+    End Interface
+End Namespace
