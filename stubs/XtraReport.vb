@@ -12,12 +12,8 @@ Public Class XRControl
 
     ''' <summary>What the control prints for a row of its bound table (-1 for none).</summary>
     Friend Overridable Function Shown(row As Integer) As String
-        If row >= 0 Then
-            For Each binding In DataBindings.Where(Function(b) b.PropertyName = "Text")
-                Return binding.Value(row)
-            Next
-        End If
-        Return Text
+        Dim binding = DataBindings.FirstOrDefault(Function(b) b.PropertyName = "Text")
+        Return If(row >= 0 AndAlso binding IsNot Nothing, binding.Value(row), Text)
     End Function
 End Class
 
