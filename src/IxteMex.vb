@@ -104,8 +104,8 @@ Public Class IxteMex
             strPrecision = Fennoren.Web.Help.Helper.GetPrecision4Trans(objStore.Precision)
             ' The logo is optional and is drawn only when the file is there. Image.FromFile
             ' keeps the file open while the image is in use.
-            If System.IO.File.Exists(m_ImagePath + "\IPOLogo.jpg") Then
-                Rcopy.xrImgLogo.Image = Image.FromFile(m_ImagePath + "\IPOLogo.jpg")
+            If System.IO.File.Exists(m_ImagePath + IO.Path.DirectorySeparatorChar + "IPOLogo.jpg") Then
+                Rcopy.xrImgLogo.Image = Image.FromFile(m_ImagePath + IO.Path.DirectorySeparatorChar + "IPOLogo.jpg")
                 ' Keeps the logo box at its designed size whatever the picture's dimensions.
                 Rcopy.xrImgLogo.CanGrow = False
             End If

@@ -31,9 +31,9 @@ Public Class IxteMexTests
 
     <Fact>
     Public Sub CreatePrint_BuildsTheInternalPOCopyOfTheOrder()
-        Dim logoFolder = Path.Combine(Path.GetTempPath(), "fennoren-logo")
+        Dim logoFolder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fennoren-logo")).FullName
         Using logo As New Bitmap(4, 3)
-            logo.Save(logoFolder & "\IPOLogo.jpg", Imaging.ImageFormat.Jpeg)
+            logo.Save(Path.Combine(logoFolder, "IPOLogo.jpg"), Imaging.ImageFormat.Jpeg)
         End Using
         Dim report = Print(42, False, logoFolder)
         Assert.Equal("IPO42", report.CellPONo.Text)
