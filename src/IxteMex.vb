@@ -31,12 +31,12 @@ Public Class IxteMex
     ''' must be set before calling. The result is an RCIxteMex report returned as Object.
     ''' </summary>
     Public Function CreatePrint() As Object Implements Shopaid.Interfaces.IPOPrint.CreatePrint
-        Dim strCnt As Integer
+        Dim baseCurrencyCode As Integer
         Dim strCur As String
         Dim objCity As City
         Dim strFINALHeader As StringBuilder
         Dim clientName As String
-        Dim CellIndiCol As DataColumn
+        Dim snoColumn As DataColumn
         Dim dsFinalHeader As DataSet
         Dim totalqty As Double = 0
         Dim strXML As String
@@ -95,9 +95,9 @@ Public Class IxteMex
             Dim objStore As New Store("StoreCode=" & m_StoreCode, Con)
             ' The BaseCurrency setting must be an integer currency code. A value of 1 also
             ' turns on the amount in words further down.
-            strCnt = CInt(System.Configuration.ConfigurationManager.AppSettings("BaseCurrency"))
+            baseCurrencyCode = CInt(System.Configuration.ConfigurationManager.AppSettings("BaseCurrency"))
             Dim objGenCur As Fennoren.Shopaid.GenericCurrency
-            objGenCur = New Currency("CurrencyCode=" & strCnt, Con)
+            objGenCur = New Currency("CurrencyCode=" & baseCurrencyCode, Con)
             strCur = objGenCur.ShortDescription
             Rcopy.CellStoreBrandName.Text = objStore.StoreBrandName
             Rcopy.lblsName.Text = objStore.StoreBrandName
@@ -197,9 +197,9 @@ Public Class IxteMex
             Rcopy.cellDeliverMode.Text = dsFinalHeader.Tables(0).Rows(0)("IndentTime")
             ' Serial numbers are 1-based, so the third line prints as 3. The column must exist
             ' before the SNo binding is added.
-            CellIndiCol = New DataColumn("SNo")
-            CellIndiCol.DataType = System.Type.GetType("System.Int32")
-            dsFinalDetail.Tables(0).Columns.Add(CellIndiCol)
+            snoColumn = New DataColumn("SNo")
+            snoColumn.DataType = System.Type.GetType("System.Int32")
+            dsFinalDetail.Tables(0).Columns.Add(snoColumn)
             Dim rowIndex As Integer
             For rowIndex = 0 To (dsFinalDetail.Tables(0).Rows.Count) - 1
                 dsFinalDetail.Tables(0).Rows(rowIndex)("SNo") = rowIndex + 1
@@ -234,7 +234,7 @@ Public Class IxteMex
             Rcopy.lblPreparedBy.Text = dsFinalHeader.Tables(0).Rows(0)("UserName")
             ' Uses the raw TotalAmount text, not the formatted one, and only for base currency
             ' code 1.
-            If strCnt = 1 Then
+            If baseCurrencyCode = 1 Then
                 Dim strAmount As String = (dsFinalHeader.Tables(0).Rows(0)("TotalAmount")).ToString
                 Rcopy.lblAmtInWords.Text = "Amount In Words: " & Fennoren.Web.Help.Helper.AmountInWords(strAmount)
             Else
