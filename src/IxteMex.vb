@@ -152,42 +152,42 @@ Public Class IxteMex
             ' Assumes the header has at least one row. The warehouse code is quoted with its
             ' quotes doubled, so it is matched as text, unlike the numeric store code above.
             Dim objSupplier As New Store("StoreCode=" & "'" & Replace(dsFinalHeader.Tables(0).Rows(0)("WarehouseCode").ToString(), "'", "''") & "'", Con)
-            Rcopy.cellSupName.Text = CStr(" " + objSupplier.StoreName)
+            Rcopy.cellSupName.Text = " " + objSupplier.StoreName
             If objSupplier.Address1 <> String.Empty Then
-                Rcopy.cellSupAddress1.Text = CStr(" " + objSupplier.Address1)
+                Rcopy.cellSupAddress1.Text = " " + objSupplier.Address1
             End If
             If objSupplier.Address2 <> String.Empty Then
-                Rcopy.cellAddress.Text = CStr(" " + objSupplier.Address2)
+                Rcopy.cellAddress.Text = " " + objSupplier.Address2
             End If
             If objSupplier.Address3 <> String.Empty Then
-                Rcopy.cellSupAddress3.Text = CStr(" " + objSupplier.Address3)
+                Rcopy.cellSupAddress3.Text = " " + objSupplier.Address3
             End If
             If Val(objSupplier.City) <> 0 Then
                 objCity = New City("CityCode=" & objSupplier.City, Con)
                 Rcopy.cellsupcode.Text = objCity.CityName & "-" & objSupplier.Pincode
             End If
-            Rcopy.Cellsup.Text = CStr("  WareHouseCode: " & objSupplier.StoreCode)
+            Rcopy.Cellsup.Text = "  WareHouseCode: " & objSupplier.StoreCode
             If objSupplier.CSTNumber <> "" Then
-                Rcopy.cellCSTNumber.Text = CStr(" CST No    " & objSupplier.CSTNumber)
+                Rcopy.cellCSTNumber.Text = " CST No    " & objSupplier.CSTNumber
             Else
                 Rcopy.cellCSTNumber.Text = ""
             End If
             If objSupplier.TINNumber <> "" Then
-                Rcopy.cellTINNumber.Text = CStr(" TIN No       " & objSupplier.TINNumber)
+                Rcopy.cellTINNumber.Text = " TIN No       " & objSupplier.TINNumber
             Else
                 Rcopy.cellTINNumber.Text = ""
             End If
             If objSupplier.DLNumber <> "" Then
-                Rcopy.cellDLNumber.Text = CStr(" DL.No      " & objSupplier.DLNumber)
+                Rcopy.cellDLNumber.Text = " DL.No      " & objSupplier.DLNumber
             Else
                 Rcopy.cellDLNumber.Text = ""
             End If
             If objSupplier.LandLine <> "" Then
-                Rcopy.CellPNo.Text = CStr(" Phone No   " & objSupplier.LandLine)
+                Rcopy.CellPNo.Text = " Phone No   " & objSupplier.LandLine
             Else
                 ' The mobile number is printed only when there is no landline.
                 If objSupplier.Mobile <> "" Then
-                    Rcopy.CellPNo.Text = CStr(" Phone No   " & objSupplier.Mobile)
+                    Rcopy.CellPNo.Text = " Phone No   " & objSupplier.Mobile
                 Else
                     Rcopy.CellPNo.Text = ""
                 End If
