@@ -38,16 +38,13 @@ Public Class IxteMex
         Dim clientName As String
         Dim snoColumn As DataColumn
         Dim dsFinalHeader As DataSet
-        Dim totalqty As Double = 0
         Dim strXML As String
         Dim dsFinalDetail As DataSet
         Dim strDate As String
         Dim strHash As Hashtable
         Dim PONO As String
-        Dim strFinalHeaderText As String = ""
         Dim StrFinalDetail As String
         clientName = ""
-        totalqty = 0
         Dim strPrecision As String
         ' Only a default. It is replaced by the store's own precision once the store is
         ' loaded, and it formats the header totals.
@@ -77,9 +74,7 @@ Public Class IxteMex
             ' Series and number are joined with no separator, so series "IPO" and number 42
             ' print as "IPO42".
             PONO = m_IPOSeries & CStr(m_IPONumber)
-            ' With "As New" each variable gets its own reader over the header XML. rdDetail is
-            ' given the detail XML before it is read.
-            Dim rdHeader, rdDetail As New IO.StringReader(strXML)
+            Dim rdHeader As New IO.StringReader(strXML), rdDetail As IO.StringReader
             dsFinalHeader = New DataSet
             dsFinalHeader.ReadXml(rdHeader)
             rdDetail = New IO.StringReader(StrFinalDetail)
